@@ -19,7 +19,7 @@ Partial Public Class PolyData
     Private _StopEvt As Boolean
     Private _RowCount As Integer
     Private _DsMain As New DataSet
-    Private _SubKey As RegistryKey = Registry.CurrentUser.CreateSubKey("VELBETOR Informatique").CreateSubKey(IIf(AppDomain.CurrentDomain.GetData("DataDirectory") = "", Application.StartupPath.Replace("\", " "), Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf("\") - 1).Replace("\", " ")))
+    Private _SubKey As RegistryKey = Registry.CurrentUser.CreateSubKey("VELBETOR Informatique").CreateSubKey(If(AppDomain.CurrentDomain.GetData("DataDirectory") = "", Application.StartupPath.Replace("\", " ").Replace("/", " "), Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf("\") - 1).Replace("\", " ")))
     Private _Disconnected As Boolean
     Private _LowDebit As Boolean
     Private _Tactile As Boolean
