@@ -4,6 +4,10 @@ Friend Class SQLConnect
     Private _Key As RegistryKey
     Private _ConnectionString As String = ""
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     Friend Sub LoadData(ByVal Key As RegistryKey)
         _Key = Key
         TxtServer.Text = Key.GetValue("Server", "")

@@ -21,6 +21,11 @@ Public Class StandIn
         Server.StandardOutput.ReadLine()
         Pd = Connect("sa")
         Pd.ExecuteQuery(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Schema.sql")), True, 0)
+        Pd.ExecuteQuery("CREATE TABLE CLIENT (ID INT IDENTITY(1,1) PRIMARY KEY, NOM NVARCHAR(50) NOT NULL UNIQUE, QTE INT NULL, MONTANT DECIMAL(18,2) NULL, NE_LE DATETIME NULL);" _
+            & "CREATE TABLE COMMANDE (NUMERO INT NOT NULL PRIMARY KEY, CLIENT INT NOT NULL REFERENCES CLIENT(ID));" _
+            & "CREATE TABLE SANS_CLE (NOM NVARCHAR(50) NULL);" _
+            & "INSERT CLIENT(NOM, QTE, MONTANT) VALUES ('Dupont', 1, 10.5), ('Martin', 2, 20), ('Durand', 3, 30.25);" _
+            & "INSERT COMMANDE(NUMERO, CLIENT) VALUES (1, 1)", True, 0)
     End Sub
 
     Public Function ConnectionString(ByVal User As String) As String
@@ -29,8 +34,12 @@ Public Class StandIn
 
     ' A new connection: the licence dialog shows, and "Version Démo" is pressed as a user would.
     Public Function Connect(ByVal User As String) As PolyData.PolyData
+        Return Connect(Function() New PolyData.PolyData(ConnectionString(User)))
+    End Function
+
+    Public Function Connect(ByVal Make As Func(Of PolyData.PolyData)) As PolyData.PolyData
         Dim Demo = Dialogs.Answer("GetSecurity", Sub(F) Dialogs.Click(F, "BtnDemo"))
-        Dim Pd As New PolyData.PolyData(ConnectionString(User))
+        Dim Pd As PolyData.PolyData = Make()
         Assert.True(Demo.Wait(1000), "the licence dialog did not show")
         Return Pd
     End Function
@@ -64,6 +73,15 @@ Public Module Dialogs
 
     Public Function Find(Of T As Control)(ByVal F As Form, ByVal Name As String) As T
         Return CType(F.Controls.Find(Name, True)(0), T)
+    End Function
+
+    ' Answers the next message box with this button, and gives its caption.
+    Public Function AnswerMessage(ByVal Result As DialogResult) As Tasks.Task(Of String)
+        Dim Caption As String = Nothing
+        Return Answer("MessageBoxForm", Sub(F)
+                                            Caption = F.Text
+                                            F.DialogResult = Result
+                                        End Sub).ContinueWith(Function(T) Caption)
     End Function
 
     Public Sub Click(ByVal F As Form, ByVal Button As String)

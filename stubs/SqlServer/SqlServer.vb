@@ -178,6 +178,7 @@ Friend Class Session
                         BVarChar(B, Base)
                         BVarChar(B, "master")
                     End Sub)
+        Token(&HE3, Sub(B) B.Write(New Byte() {7, 5, 9, 4, &HD0, 0, 52, 0})) ' collation
         Done(&HFD, 0, 0)
     End Sub
 
@@ -385,7 +386,7 @@ Friend Class Session
         W.Write(CUShort(Count))
         For i As Integer = 0 To Count - 1
             W.Write(0)
-            W.Write(CUShort(If(IsNull(Schema.Rows(i)("IsAutoIncrement"), False), &H11, &H5)))
+            W.Write(CUShort(If(IsNull(Schema.Rows(i)("IsAutoIncrement"), False), &H10, &H8) Or If(IsNull(Schema.Rows(i)("IsKey"), False), 0, 1)))
             Select Case Type.GetTypeCode(Types(i))
                 Case TypeCode.Boolean : W.Write(New Byte() {&H68, 1})
                 Case TypeCode.Byte : W.Write(New Byte() {&H26, 1})
@@ -411,7 +412,7 @@ Friend Class Session
         For Each Values As Object() In Rows
             W.Write(CByte(&HD1))
             For i As Integer = 0 To Count - 1
-                WriteValue(Types(i), Values(i))
+                WriteValue(Types(i), Values(i), Not IsNull(Schema.Rows(i)("IsKey"), False))
             Next
         Next
         Done(InProc, &H11, Rows.Count)
@@ -442,7 +443,8 @@ Friend Class Session
                     End Sub)
     End Sub
 
-    Private Sub WriteValue(ByVal Type As Type, ByVal Value As Object)
+    ' A key column is sent NOT NULL: its fixed-size values go without their length.
+    Private Sub WriteValue(ByVal Type As Type, ByVal Value As Object, ByVal Nullable As Boolean)
         Dim B() As Byte
         If Value Is DBNull.Value Then
             If Type Is GetType(Byte()) OrElse System.Type.GetTypeCode(Type) = TypeCode.String OrElse System.Type.GetTypeCode(Type) = TypeCode.Object Then
@@ -480,7 +482,7 @@ Friend Class Session
                     Exit Sub
                 End If
         End Select
-        W.Write(CByte(B.Length))
+        If Nullable Or Type Is GetType(Decimal) Then W.Write(CByte(B.Length))
         W.Write(B)
     End Sub
 #End Region
