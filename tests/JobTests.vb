@@ -247,6 +247,21 @@ Public Class JobTests
     Public Sub Job14_InsertTraceOnlyWithShiftAndAlt()
         Pd.InsertTrace("SELECT 1", Now, Now)
         Assert.Equal(0L, Scalar("SELECT COUNT(*) FROM SYS_TRACE"))
+        ' The user holds Shift and Alt in a window of the program.
+        Using F As New Form With {.Text = "Trace"}
+            F.Show()
+            Try
+                Process.Start("xdotool", "search --sync --name ^Trace$ windowfocus --sync keydown shift keydown alt").WaitForExit()
+                Dim Deadline As Date = Now.AddSeconds(10)
+                While Control.ModifierKeys <> (Keys.Shift Or Keys.Alt) And Now < Deadline
+                    Application.DoEvents()
+                End While
+                Pd.InsertTrace("SELECT 'l''essai'", Now, Now)
+            Finally
+                Process.Start("xdotool", "keyup alt keyup shift").WaitForExit()
+            End Try
+        End Using
+        Assert.Equal("SELECT 'l''essai'", Scalar("SELECT SQL FROM SYS_TRACE"))
     End Sub
 
     <Fact>
