@@ -180,7 +180,7 @@ Partial Public Class PolyData
             Answer = "'" & Data.ToString & "'"
         Else
             Select Case Dc.DataType.ToString
-                Case "System.Boolean", "System.Byte", "System.SByte"
+                Case "System.Boolean"
                     Try
                         If WithLike Then
                             If (CType(Data, SqlTypes.SqlBoolean)).IsNull Then
@@ -218,11 +218,11 @@ Partial Public Class PolyData
                             End If
                         End If
                     End Try
-                Case "System.Int16", "System.Int32", "System.Int64", "System.Single", "System.Double", "System.Uint16", "System.Uint32", "System.Uint64", "System.Decimal"
+                Case "System.Byte", "System.SByte", "System.Int16", "System.Int32", "System.Int64", "System.Single", "System.Double", "System.Uint16", "System.Uint32", "System.Uint64", "System.Decimal"
                     If WithLike Then
-                        Answer = "=" & Data
+                        Answer = "=" & Convert.ToString(Data, Globalization.CultureInfo.InvariantCulture)
                     Else
-                        Answer = Data
+                        Answer = Convert.ToString(Data, Globalization.CultureInfo.InvariantCulture)
                     End If
                 Case "System.Byte[]"
                     Answer = Data
@@ -299,32 +299,36 @@ Partial Public Class PolyData
                 End Try
             Next
         End If
-        Sc.Open()
-        If Dt Is Nothing Then
-            Try
-                Dim sdr As SqlDataReader = SqlCde.ExecuteReader
-            Catch ex As SqlException
-                If Avertissement Then
-                    MsgBox(ex.Message)
-                Else
-                    RaiseEvent SQLError(ex.Message)
-                End If
-            End Try
-        Else
-            Dim Da As New SqlDataAdapter(SqlCde)
-            Try
-                SqlCde.CommandTimeout = TimeOut
-                Da.Fill(Dt)
-            Catch ex As SqlException
-                If Avertissement Then
-                    MsgBox(ex.Message)
-                Else
-                    RaiseEvent SQLError(ex.Message)
-                End If
-            End Try
-        End If
-        Sc.Close()
-        Cursor.Current = Cursors.Default
+        Try
+            Sc.Open()
+            If Dt Is Nothing Then
+                Try
+                    Dim sdr As SqlDataReader = SqlCde.ExecuteReader
+                Catch ex As SqlException
+                    If Avertissement Then
+                        MsgBox(ex.Message)
+                    Else
+                        RaiseEvent SQLError(ex.Message)
+                    End If
+                End Try
+            Else
+                Dim Da As New SqlDataAdapter(SqlCde)
+                Try
+                    SqlCde.CommandTimeout = TimeOut
+                    Da.Fill(Dt)
+                Catch ex As SqlException
+                    If Avertissement Then
+                        MsgBox(ex.Message)
+                    Else
+                        RaiseEvent SQLError(ex.Message)
+                    End If
+                End Try
+            End If
+        Finally
+            Sc.Close()
+            SqlCde.Parameters.Clear() 'les paramètres peuvent resservir à un autre appel
+            Cursor.Current = Cursors.Default
+        End Try
     End Sub
 
     Public Function GetDate() As Date
@@ -432,7 +436,7 @@ Partial Public Class PolyData
     Public Sub SaveXml(ByVal Dt As DataTable, Optional ByVal FileName As String = Nothing)
         If FileName = Nothing Then FileName = Application.StartupPath & "\Datastore.xml"
         Dim DsDatastore As New DataSet("Sequoia")
-        DsDatastore.Tables.Add(Dt)
+        DsDatastore.Tables.Add(Dt.Copy)
         Try
             DsDatastore.WriteXml(FileName, XmlWriteMode.WriteSchema)
         Catch ex As Exception
@@ -647,28 +651,28 @@ Partial Public Class PolyData
                         If ColName = "*" Then 'Dans ce cas on l'a extend pour toutes les colonnes identiquement nommées...
                             For j = 0 To Dt2.Columns.Count - 1
                                 If Dt.Columns.Contains(Dt2.Columns(j).ColumnName) Then
-                                    Dt.Columns(Dt2.Columns(j).ColumnName).ExtendedProperties.Add("ColumnName", Dt2.Columns(j).ColumnName)
+                                    Dt.Columns(Dt2.Columns(j).ColumnName).ExtendedProperties("ColumnName") = Dt2.Columns(j).ColumnName
                                 End If
                             Next
                         Else
                             ''						'On recupere le nom
-                            NameSelect = SplitColSelect(i).Substring(iEndFrom).Replace("AS", "").Replace("[", "").Replace("]", "").Trim
+                            NameSelect = SplitColSelect(i).Substring(iEndFrom).Replace(" AS ", " ").Replace("[", "").Replace("]", "").Trim
                             If NameSelect = "" Then NameSelect = ColName
                             ''						'On vérifie si la colonne existe
                             If Dt.Columns.Contains(NameSelect) Then
-                                Dt.Columns(NameSelect).ExtendedProperties.Add("ColumnName", ColName)
+                                Dt.Columns(NameSelect).ExtendedProperties("ColumnName") = ColName
                             End If
                         End If
                     Else
                         If SplitColSelect(i) <> "" Then
                             ColName = SplitColSelect(i).Replace("[", "").Replace("]", "").Trim(" ")
-                            If Dt2.Columns.Contains(ColName) Then Dt.Columns(ColName).ExtendedProperties.Add("ColumnName", ColName)
+                            If Dt2.Columns.Contains(ColName) Then Dt.Columns(ColName).ExtendedProperties("ColumnName") = ColName
                         End If
                     End If
                 End If
             Next
             'Affecter la primarykey valable avec 
-            If Dt.PrimaryKey Is Nothing Then
+            If Dt.PrimaryKey.Length = 0 Then
                 Dim DcPrimBase As DataColumn() = Dt2.PrimaryKey
                 Dim DcPrimSel(DcPrimBase.Length - 1) As DataColumn 'elle a la meme longueur mais les valeurs sont des colonnes
                 For i = 0 To DcPrimBase.Length - 1
@@ -676,12 +680,20 @@ Partial Public Class PolyData
                         If Dt.Columns(j).ExtendedProperties.Contains("ColumnName") Then
                             If Dt.Columns(j).ExtendedProperties.Item("ColumnName") = DcPrimBase(i).ColumnName Then
                                 DcPrimSel(i) = Dt.Columns(j)
+                                If DcPrimBase(i).AutoIncrement Then 'identité : une nouvelle ligne prend une valeur provisoire négative
+                                    DcPrimSel(i).AutoIncrementSeed = -1
+                                    DcPrimSel(i).AutoIncrementStep = -1
+                                    DcPrimSel(i).AutoIncrement = True
+                                End If
                                 Exit For
                             End If
                         End If
                     Next
                 Next
-                Dt.PrimaryKey = DcPrimSel
+                Try
+                    Dt.PrimaryKey = DcPrimSel
+                Catch ex As ArgumentException 'la clé se répète (jointure) : la table reste sans clé
+                End Try
 
             End If
         End If

@@ -106,6 +106,7 @@ Public Class JobTests
         Assert.Equal(10.5D, CDec(Dt.Rows(0)("MONTANT")))
         Assert.Equal("C", Dt.ExtendedProperties("Alias"))
         Assert.Equal("NOM", Dt.Columns("NOM_CLIENT").ExtendedProperties("ColumnName"))
+        Assert.Same(Dt.Columns("ID"), Dt.PrimaryKey.Single())
         Assert.Equal("C.ID=1 ", Pd.GetSQLPrimary(Dt.Rows(0), False, False))
         Assert.Equal(" WHERE [ID] = 1", Pd.GetPrimaryWhere(Dt.Rows(0)))
     End Sub
@@ -124,7 +125,8 @@ Public Class JobTests
         Assert.Equal(0, Struct.Rows.Count)
         Assert.Equal(5, Struct.Columns.Count)
         Dim Given As New DataTable
-        Assert.Same(Given, Pd.GetDataQuery("SELECT * FROM CLIENT WHERE ID <= 3", Nothing, True, False, False, Given))
+        Assert.Same(Given, Pd.GetDataQuery("SELECT * FROM CLIENT WHERE ID <= 3", "CLIENT", True, False, False, Given))
+        Pd.GetDataQuery("SELECT * FROM CLIENT WHERE ID <= 3", "CLIENT", True, False, False, Given)
         Assert.Equal(3, Given.Rows.Count)
     End Sub
 
@@ -267,10 +269,13 @@ Public Class JobTests
     <Fact>
     Public Sub Job15_SaveXml()
         Dim FileName As String = Path.GetTempFileName()
-        Pd.SaveXml(Pd.GetData("CLIENT", "ID = 1"), FileName)
+        Dim Dt As DataTable = Pd.GetData("CLIENT", "ID = 1")
+        Pd.SaveXml(Dt, FileName)
+        Dt.Rows(0)("NOM") = "Dupond"
+        Pd.SaveXml(Dt, FileName)
         Dim Ds As New DataSet
         Ds.ReadXml(FileName)
-        Assert.Equal("Dupont", Ds.Tables("CLIENT").Rows(0)("NOM"))
+        Assert.Equal("Dupond", Ds.Tables("CLIENT").Rows(0)("NOM"))
         File.Delete(FileName)
     End Sub
 
@@ -280,6 +285,8 @@ Public Class JobTests
         Assert.Equal("LIKE 'l''a%'", Pd.PrototypeData(Dt.Columns("NOM"), "l'a", True))
         Assert.Equal("'l''a'", Pd.PrototypeData(Dt.Rows(0), "NOM", "l'a"))
         Assert.Equal("=5", Pd.PrototypeData(Dt.Columns("QTE"), 5, True))
+        Assert.Equal("=10.5", Pd.PrototypeData(Dt.Columns("MONTANT"), 10.5D, True))
+        Assert.Equal("2", Pd.PrototypeData(New DataColumn("B", GetType(Byte)), CByte(2)))
         Assert.Equal(" = 1", Pd.PrototypeData(New DataColumn("B", GetType(Boolean)), True, True))
     End Sub
 
