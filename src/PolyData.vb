@@ -78,8 +78,7 @@ Partial Public Class PolyData
         If _User = "dbo" Then
             _Domain = _User
         Else
-            Dim Temp As DataTable = GetDataQuery("SELECT Name FROM sysusers WHERE ISSQLROLE = 1 AND Name NOT LIKE 'db_%' AND Name <> 'Public'")
-            For Each Dr As DataRow In Temp.Rows
+            For Each Dr As DataRow In GetDataQuery("SELECT Name FROM sysusers WHERE ISSQLROLE = 1 AND Name NOT LIKE 'db_%' AND Name <> 'Public'").Rows
                 If IsNull(GetDataScalar("SELECT IS_MEMBER('" + Dr.Item("Name").ToString.Replace("'", "''") + "')", False, False), 0) = 1 Then
                     _Domain = Dr.Item("Name")
                     Exit For
@@ -152,9 +151,9 @@ Partial Public Class PolyData
                     Dc.ReadOnly = False
                     Try
                         Dim Cumul As Decimal = CType(Dt.Rows(0).Item(Dc.ColumnName), Decimal)
-                        Dim FildName As String = Dc.ColumnName.ToLower.Replace("polydata_cumul_", "").Replace("polydata_cumulz_", "")
+                        Dim FieldName As String = Dc.ColumnName.ToLower.Replace("polydata_cumul_", "").Replace("polydata_cumulz_", "")
                         For i As Integer = IIf(Dc.ColumnName.ToLower.StartsWith("polydata_cumulz"), Dt.Rows.Count - 1, 0) To IIf(Dc.ColumnName.ToLower.StartsWith("polydata_cumulz"), 0, Dt.Rows.Count - 1) Step IIf(Dc.ColumnName.ToLower.StartsWith("polydata_cumulz"), -1, 1)
-                            Cumul += IsNull(Dt.Rows(i).Item(FildName, DataRowVersion.Original), 0)
+                            Cumul += IsNull(Dt.Rows(i).Item(FieldName, DataRowVersion.Original), 0)
                             Dt.Rows(i).Item(Dc.ColumnName) = Cumul
                         Next
                     Catch ex As Exception
@@ -165,8 +164,7 @@ Partial Public Class PolyData
         End If
     End Sub
     Public Function PrototypeData(ByVal Dr As DataRow, ByVal ColumnName As String, ByVal Data As Object, Optional ByVal WithLike As Boolean = False) As Object
-        Dim PolyDataColumn As DataColumn = Dr.Table.Columns(ColumnName)
-        Return PrototypeData(PolyDataColumn, Data, WithLike)
+        Return PrototypeData(Dr.Table.Columns(ColumnName), Data, WithLike)
     End Function
     Public Function PrototypeData(ByVal Dc As DataColumn, ByVal Data As Object, Optional ByVal WithLike As Boolean = False) As Object
         Dim Answer As Object
@@ -268,13 +266,13 @@ Partial Public Class PolyData
     End Function
     Public Function GetPrimaryWhere(ByVal Dr As DataRow) As String
         Try
-            Dim DtPrim As String = " WHERE "
-            For Each Dc As DataColumn In CType(Dr.Table.ExtendedProperties.Item("TableMain").PrimaryKey, System.Collections.IEnumerable)
-                DtPrim &= "[" & Dc.ColumnName & "] = " & PrototypeData(Dc, Dr.Item(Dc.ColumnName, If(Dr.RowState = DataRowState.Added, _
+            Dim SQLWhere As String = " WHERE "
+            For Each Dc As DataColumn In Dr.Table.ExtendedProperties.Item("TableMain").PrimaryKey
+                SQLWhere &= "[" & Dc.ColumnName & "] = " & PrototypeData(Dc, Dr.Item(Dc.ColumnName, If(Dr.RowState = DataRowState.Added, _
                              DataRowVersion.Current, _
                              DataRowVersion.Original)), False).ToString & " AND "
             Next
-            Return DtPrim.Substring(0, DtPrim.Length - 5)
+            Return SQLWhere.Substring(0, SQLWhere.Length - 5)
         Catch ex As Exception
             PolyMessage(ex.Message & vbNewLine & "Pensez à mettre la colonne de clé primaire dans votre requête", "Polymorphe 2.0", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information, System.Windows.Forms.MessageBoxDefaultButton.Button1)
             Return ""
@@ -575,38 +573,38 @@ Partial Public Class PolyData
         If SQLstring.IndexOf("FROM") = -1 Then Exit Sub
         If SQLstring.Substring(0, 7) <> "SELECT " Then Exit Sub
         SQLstring = SQLstring.Substring(7).Trim
-        Dim Premier As Integer = -1
-        Dim Dernier As Integer
+        Dim Depth As Integer = -1
+        Dim iStartParenthesis As Integer
         Dim i, j As Integer
         Dim ColSelect, ColFrom As String
-        Dim Alias2 As String
-        Dim DtValueTemp As String = SQLstring 'Ensuite supprimer tout ce qui se trouvera entre les parenthèses qui produisent des tables virtuelles.
+        Dim TableAlias As String
+        Dim SQLWithoutSubQueries As String = SQLstring 'Ensuite supprimer tout ce qui se trouvera entre les parenthèses qui produisent des tables virtuelles.
         Dim iStartFrom As Integer, iEndFrom As Integer
         Dim StrTable As String
         Dim SplitColSelect() As String
         Dim ColName, NameSelect As String
-        Dim Dt2 As DataTable
+        Dim DtMain As DataTable
         For i = 0 To SQLstring.Length - 1
             If SQLstring(i) = "(" Then
-                If Premier = -1 Then
-                    Dernier = i
-                    Premier = Premier + 1
+                If Depth = -1 Then
+                    iStartParenthesis = i
+                    Depth = Depth + 1
                 End If
-                Premier = Premier + 1
+                Depth = Depth + 1
             End If
-            If SQLstring(i) = ")" Then Premier = Premier - 1
-            If Premier = 0 Then
+            If SQLstring(i) = ")" Then Depth = Depth - 1
+            If Depth = 0 Then
                 Try
-                    DtValueTemp = DtValueTemp.Replace(SQLstring.Substring(Dernier, i - Dernier + 1), "(*)")
+                    SQLWithoutSubQueries = SQLWithoutSubQueries.Replace(SQLstring.Substring(iStartParenthesis, i - iStartParenthesis + 1), "(*)")
 
                 Catch
                 End Try
-                Premier = -1
+                Depth = -1
             End If
         Next
-        If DtValueTemp.IndexOf(" FROM ") < 0 Then Exit Sub 'Il n'y a pas de "FROM"
-        ColSelect = DtValueTemp.Substring(0, DtValueTemp.IndexOf(" FROM ")).Trim
-        ColFrom = DtValueTemp.Substring(DtValueTemp.IndexOf(" FROM ") + 6).Trim
+        If SQLWithoutSubQueries.IndexOf(" FROM ") < 0 Then Exit Sub 'Il n'y a pas de "FROM"
+        ColSelect = SQLWithoutSubQueries.Substring(0, SQLWithoutSubQueries.IndexOf(" FROM ")).Trim
+        ColFrom = SQLWithoutSubQueries.Substring(SQLWithoutSubQueries.IndexOf(" FROM ") + 6).Trim
         'Supprimer from...where...
         ColFrom = ColFrom.Replace("INNER JOIN", ",")
         ColFrom = ColFrom.Replace("LEFT OUTER JOIN", ",")
@@ -627,19 +625,19 @@ Partial Public Class PolyData
             If iEndFrom = -1 Then iEndFrom = ColFrom.Length
             StrTable = ColFrom.Substring(iStartFrom, iEndFrom - iStartFrom).Trim
             If StrTable.IndexOf(" ") > 0 Then
-                Alias2 = StrTable.Substring(StrTable.IndexOf(" ")).Trim
+                TableAlias = StrTable.Substring(StrTable.IndexOf(" ")).Trim
                 StrTable = StrTable.Substring(0, StrTable.IndexOf(" ")).Trim
             Else
-                Alias2 = StrTable
+                TableAlias = StrTable
             End If 'Vu ALIAS
-            If Not Dt.ExtendedProperties.Contains("Alias") Then Dt.ExtendedProperties.Add("Alias", Alias2)
-            ColSelect = ColSelect.Replace(Alias2 & ".", StrTable & ".")
+            If Not Dt.ExtendedProperties.Contains("Alias") Then Dt.ExtendedProperties.Add("Alias", TableAlias)
+            ColSelect = ColSelect.Replace(TableAlias & ".", StrTable & ".")
             ColSelect = ColSelect.Replace(" *", " " & StrTable & ".*")
             'Exemple : SELECT * FROM VIEW_FACTURE_CHIFFRAGE UNE_FACTURE ,....
             If ColSelect = "*" Then ColSelect = StrTable & ".*"
             SplitColSelect = ColSelect.Split(",")
             ''			'On parcours toutes les colonnes
-            Dt2 = CType(Dt.ExtendedProperties.Item("TableMain"), DataTable)
+            DtMain = CType(Dt.ExtendedProperties.Item("TableMain"), DataTable)
             For i = 0 To SplitColSelect.Length - 1
                 If SplitColSelect(i).Trim.Substring(0, 1) <> "(" Then
                     If SplitColSelect(i).IndexOf(StrTable & ".") >= 0 Then
@@ -649,9 +647,9 @@ Partial Public Class PolyData
                         ColName = SplitColSelect(i).Substring(iStartFrom, iEndFrom - iStartFrom)
                         ColName = ColName.Replace("[", "").Replace("]", "")
                         If ColName = "*" Then 'Dans ce cas on l'a extend pour toutes les colonnes identiquement nommées...
-                            For j = 0 To Dt2.Columns.Count - 1
-                                If Dt.Columns.Contains(Dt2.Columns(j).ColumnName) Then
-                                    Dt.Columns(Dt2.Columns(j).ColumnName).ExtendedProperties("ColumnName") = Dt2.Columns(j).ColumnName
+                            For j = 0 To DtMain.Columns.Count - 1
+                                If Dt.Columns.Contains(DtMain.Columns(j).ColumnName) Then
+                                    Dt.Columns(DtMain.Columns(j).ColumnName).ExtendedProperties("ColumnName") = DtMain.Columns(j).ColumnName
                                 End If
                             Next
                         Else
@@ -666,14 +664,14 @@ Partial Public Class PolyData
                     Else
                         If SplitColSelect(i) <> "" Then
                             ColName = SplitColSelect(i).Replace("[", "").Replace("]", "").Trim(" ")
-                            If Dt2.Columns.Contains(ColName) Then Dt.Columns(ColName).ExtendedProperties("ColumnName") = ColName
+                            If DtMain.Columns.Contains(ColName) Then Dt.Columns(ColName).ExtendedProperties("ColumnName") = ColName
                         End If
                     End If
                 End If
             Next
             'Affecter la primarykey valable avec 
             If Dt.PrimaryKey.Length = 0 Then
-                Dim DcPrimBase As DataColumn() = Dt2.PrimaryKey
+                Dim DcPrimBase As DataColumn() = DtMain.PrimaryKey
                 Dim DcPrimSel(DcPrimBase.Length - 1) As DataColumn 'elle a la meme longueur mais les valeurs sont des colonnes
                 For i = 0 To DcPrimBase.Length - 1
                     For j = 0 To Dt.Columns.Count - 1
