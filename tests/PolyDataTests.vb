@@ -1,7 +1,7 @@
 Imports Response = PolyData.PolyData.SaveResponse
 
-' One test a job of JOBS.md, through the library as a program calls it, then the rules the jobs rest on.
-Public Class JobTests
+' Each call a program makes, through the library as the program joins it, then the rules those calls rest on.
+Public Class PolyDataTests
     Implements IClassFixture(Of StandIn)
     Private ReadOnly S As StandIn
     Private ReadOnly Pd As PolyData.PolyData
@@ -16,7 +16,7 @@ Public Class JobTests
     End Function
 
     <Fact>
-    Public Sub Job01_ConnectsFromConnectionString()
+    Public Sub ConnectsFromConnectionString()
         Assert.Equal("127.0.0.1," & S.Port, Pd.Server)
         Assert.Equal("TEST", Pd.DataBase)
         Assert.Equal("dbo", Pd.User)
@@ -27,7 +27,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job01_RoleMemberGetsRoleAsDomain()
+    Public Sub RoleMemberGetsRoleAsDomain()
         Pd.ExecuteQuery("CREATE ROLE COMPTA; ALTER ROLE COMPTA ADD MEMBER bob; INSERT UTILISATEUR_RENSEIGNEMENTS(UTILISATEUR, EXPORT_DONNEES_INTERDIT) VALUES ('bob', 1)", True, 0)
         Dim Bob As PolyData.PolyData = S.Connect("bob")
         Assert.Equal("bob", Bob.User)
@@ -36,7 +36,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job02_ConnectsFromServerAndDatabase()
+    Public Sub ConnectsFromServerAndDatabase()
         Dim P As PolyData.PolyData = S.Connect(Function() New PolyData.PolyData("127.0.0.1," & S.Port, "TEST", "sa", "secret", False))
         Assert.Equal("dbo", P.User)
         Assert.Equal("TEST", P.DataBase)
@@ -44,7 +44,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job03_ConnectsThroughDialogThenAutomatically()
+    Public Sub ConnectsThroughDialogThenAutomatically()
         For Each Name As String In Pd.SubKey.GetValueNames()
             Pd.SubKey.DeleteValue(Name)
         Next
@@ -74,7 +74,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job04_LicenceDialogKeepsOkDisabledForAWrongKey()
+    Public Sub LicenceDialogKeepsOkDisabledForAWrongKey()
         Dim Id As String = Nothing, WrongKey As Boolean = True, NotANumber As Boolean = True
         Dim Check = Dialogs.Answer("GetSecurity", Sub(F)
                                                       Id = Dialogs.Find(Of TextBox)(F, "TxtSecurityCode").Text
@@ -93,7 +93,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job05_GetDataReadsATable()
+    Public Sub GetDataReadsATable()
         Dim Dt As DataTable = Pd.GetData("CLIENT", "QTE >= 2 AND ID <= 3", "QTE DESC", 1)
         Assert.Equal(1, Dt.Rows.Count)
         Assert.Equal("Durand", Dt.Rows(0)("NOM"))
@@ -101,7 +101,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job06_GetDataQueryTiesColumnsToTableMain()
+    Public Sub GetDataQueryTiesColumnsToTableMain()
         Dim Dt As DataTable = Pd.GetDataQuery("SELECT C.ID, C.NOM AS NOM_CLIENT, C.MONTANT FROM CLIENT C WHERE C.NOM = 'dupont'", "CLIENT")
         Assert.Equal(10.5D, CDec(Dt.Rows(0)("MONTANT")))
         Assert.Equal("C", Dt.ExtendedProperties("Alias"))
@@ -112,14 +112,14 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job06_RunningTotals()
+    Public Sub RunningTotals()
         Dim Dt As DataTable = Pd.GetDataQuery("SELECT ID, QTE, 0 AS polydata_cumul_QTE, 0 AS polydata_cumulz_QTE FROM CLIENT WHERE ID <= 3 ORDER BY ID")
         Assert.Equal({1, 3, 6}, Dt.Rows.Cast(Of DataRow).Select(Function(R) CInt(R("polydata_cumul_QTE"))))
         Assert.Equal({6, 5, 3}, Dt.Rows.Cast(Of DataRow).Select(Function(R) CInt(R("polydata_cumulz_QTE"))))
     End Sub
 
     <Fact>
-    Public Sub Job06_NothingIfZeroStructureOnlyAndGivenTable()
+    Public Sub NothingIfZeroStructureOnlyAndGivenTable()
         Assert.Null(Pd.GetDataQuery("SELECT * FROM CLIENT WHERE 1 = 0", Nothing, True, False, True))
         Dim Struct As DataTable = Pd.GetDataQuery("SELECT * FROM CLIENT", Nothing, True, True, False)
         Assert.Equal(0, Struct.Rows.Count)
@@ -131,7 +131,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job06_SqlErrorRaisesEventOrWarns()
+    Public Sub SqlErrorRaisesEventOrWarns()
         Dim Errors As New List(Of String)
         AddHandler Pd.SQLError, Sub(M) Errors.Add(M)
         Assert.Null(Pd.GetDataQuery("SELECT * FROM NOPE", Nothing, False))
@@ -143,13 +143,13 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job07_GetDataScalar()
+    Public Sub GetDataScalar()
         Assert.Equal(3L, Scalar("SELECT COUNT(*) FROM CLIENT WHERE ID <= 3"))
         Assert.Null(Scalar("SELECT NOM FROM CLIENT WHERE 1 = 0"))
     End Sub
 
     <Fact>
-    Public Sub Job08_ExecuteQueryRunsOrWritesDisconnectData()
+    Public Sub ExecuteQueryRunsOrWritesDisconnectData()
         Pd.ExecuteQuery("UPDATE CLIENT SET NE_LE = '2000-01-02' WHERE ID = 2", True, 0)
         Assert.Equal(New Date(2000, 1, 2), Scalar("SELECT NE_LE FROM CLIENT WHERE ID = 2"))
         Dim Xml As String = Application.StartupPath & "\DisconnectData.xml"
@@ -163,7 +163,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job09_SaveDatarowInsertsUpdatesDeletes()
+    Public Sub SaveDatarowInsertsUpdatesDeletes()
         Dim Dt As DataTable = Pd.GetData("CLIENT", "1 = 0")
         Dim Dr As DataRow = Dt.NewRow()
         Dr("NOM") = "Bernard"
@@ -189,7 +189,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job09_SaveDatarowAnswers()
+    Public Sub SaveDatarowAnswers()
         Assert.Equal(Response.DrNothing, Pd.SaveDatarow(Nothing))
         Dim Dt As DataTable = Pd.GetData("CLIENT", "ID = 1")
         Assert.Equal(Response.Detached, Pd.SaveDatarow(Dt.NewRow()))
@@ -202,7 +202,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job17_SqlErrorMessages()
+    Public Sub SqlErrorMessages()
         Dim Dt As DataTable = Pd.GetData("CLIENT", "ID = 1")
         Dim Dup As DataRow = Dt.NewRow()
         Dup("NOM") = "Dupont"
@@ -217,7 +217,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job10_ExecuteProcedure()
+    Public Sub ExecuteProcedure()
         Pd.ExecuteQuery("CREATE PROCEDURE PU_MONTANT @Nom NVARCHAR(50), @Montant DECIMAL(18,2) AS UPDATE CLIENT SET MONTANT = @Montant WHERE NOM = @Nom", True, 0)
         Pd.ExecuteQuery("CREATE PROCEDURE PS_CLIENT @Nom NVARCHAR(50) AS SELECT * FROM CLIENT WHERE NOM = @Nom", True, 0)
         Pd.ExecuteProcedure("PU_MONTANT", {New SqlParameter("@Nom", "Martin"), New SqlParameter("@Montant", 42.5D)})
@@ -227,18 +227,18 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job11_GetDate()
+    Public Sub GetDate()
         Assert.InRange(Pd.GetDate(), Now.AddMinutes(-1), Now.AddMinutes(1))
     End Sub
 
     <Fact>
-    Public Sub Job12_GetParameterCreatesTheMissingOne()
+    Public Sub GetParameterCreatesTheMissingOne()
         Assert.Equal(42, Pd.GetParameter("DELAI", 42))
         Assert.Equal("42", Pd.GetParameter("DELAI", 7))
     End Sub
 
     <Fact>
-    Public Sub Job13_SaveConfigAndGetConfig()
+    Public Sub SaveConfigAndGetConfig()
         Pd.SaveConfig("COULEUR", "Bleu")
         Assert.Equal("Bleu", Pd.GetConfig("COULEUR"))
         Pd.SaveConfig("COULEUR", Nothing)
@@ -246,7 +246,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job14_InsertTraceOnlyWithShiftAndAlt()
+    Public Sub InsertTraceOnlyWithShiftAndAlt()
         Pd.InsertTrace("SELECT 1", Now, Now)
         Assert.Equal(0L, Scalar("SELECT COUNT(*) FROM SYS_TRACE"))
         ' The user holds Shift and Alt in a window of the program.
@@ -267,7 +267,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job15_SaveXml()
+    Public Sub SaveXml()
         Dim FileName As String = Path.GetTempFileName()
         Dim Dt As DataTable = Pd.GetData("CLIENT", "ID = 1")
         Pd.SaveXml(Dt, FileName)
@@ -280,7 +280,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job16_PrototypeData()
+    Public Sub PrototypeData()
         Dim Dt As DataTable = Pd.GetData("CLIENT", "ID = 1")
         Assert.Equal("LIKE 'l''a%'", Pd.PrototypeData(Dt.Columns("NOM"), "l'a", True))
         Assert.Equal("'l''a'", Pd.PrototypeData(Dt.Rows(0), "NOM", "l'a"))
@@ -291,7 +291,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job18_Messages()
+    Public Sub Messages()
         Dim Box = Dialogs.AnswerMessage(DialogResult.OK)
         Assert.Equal(DialogResult.OK, Pd.PolyMessage("Bonjour", "Titre"))
         Assert.Equal("Titre", Box.Result)
@@ -300,7 +300,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job19_PasswordDialog()
+    Public Sub PasswordDialog()
         Dim F As New PolyData.Pwd_Form
         Dialogs.Answer("Pwd_Form", Sub(Form)
                                        Dialogs.Find(Of MaskedTextBox)(Form, "Mt").Text = "secret"
