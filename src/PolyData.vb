@@ -7,7 +7,7 @@ Imports System.Data.SqlTypes
 
 Partial Public Class PolyData
 #Region "Property"
-    Private WithEvents _Pc As SQLConnect
+    Private WithEvents _ConnectDialog As SQLConnect
     Private _ConnectionString As String
     Private _Server As String
     Private _DataBase As String
@@ -47,23 +47,23 @@ Partial Public Class PolyData
 #Region "public"
     Public Sub New(ByVal Server As String, _
             ByVal Database As String, _
-            ByVal USerName As String, _
+            ByVal UserName As String, _
             ByVal Password As String, IntegratedSecurity As Boolean)
 
-        Me.New(IIf(IntegratedSecurity, "Integrated Security=SSPI;", "") + "data source=" + Server + ";initial catalog=" + Database + ";persist security info=True;user id=" + USerName + ";workstation id=" + System.Environment.MachineName + ";packet size=4096" + IIf(Password = Nothing, "", ";password=" + Password))
+        Me.New(IIf(IntegratedSecurity, "Integrated Security=SSPI;", "") + "data source=" + Server + ";initial catalog=" + Database + ";persist security info=True;user id=" + UserName + ";workstation id=" + System.Environment.MachineName + ";packet size=4096" + IIf(Password = Nothing, "", ";password=" + Password))
 
     End Sub
 
     Public Sub New(ByVal BaseConnectionString As String)
         If BaseConnectionString = "" Then '1er cas
-            _Pc = New SQLConnect 'Constructeur
-            _Pc.LoadData(_SubKey)
-            If Not _Pc.AutoLoad Then
+            _ConnectDialog = New SQLConnect 'Constructeur
+            _ConnectDialog.LoadData(_SubKey)
+            If Not _ConnectDialog.AutoLoad Then
                 Do
-                    If _Pc.ShowDialog() <> Windows.Forms.DialogResult.OK Then Application.Exit() : Process.GetCurrentProcess.Kill() : Exit Sub
-                Loop While _Pc.ConnectionString = ""
+                    If _ConnectDialog.ShowDialog() <> Windows.Forms.DialogResult.OK Then Application.Exit() : Process.GetCurrentProcess.Kill() : Exit Sub
+                Loop While _ConnectDialog.ConnectionString = ""
             End If 'Ensuite les différentes connections
-            _ConnectionString = _Pc.ConnectionString
+            _ConnectionString = _ConnectDialog.ConnectionString
         Else
             _ConnectionString = BaseConnectionString
         End If
@@ -86,11 +86,11 @@ Partial Public Class PolyData
             Next
 
         End If
-        If _Pc IsNot Nothing Then
-            _Disconnected = _Pc.Disconnected
-            _LowDebit = _Pc.LowDebit
-            _Tactile = _Pc.Tactile
-            _Demo = _Pc.Demo
+        If _ConnectDialog IsNot Nothing Then
+            _Disconnected = _ConnectDialog.Disconnected
+            _LowDebit = _ConnectDialog.LowDebit
+            _Tactile = _ConnectDialog.Tactile
+            _Demo = _ConnectDialog.Demo
         End If
         'Continuer la connection
         GlobalFunction.TestKey(Me)
